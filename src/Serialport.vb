@@ -1,0 +1,154 @@
+Module serialport
+
+
+    'SOH START OF HEADAR
+    Public StartOfHeader As Byte = &H1
+    'END OF TRANSFER 'EOT
+    Public EndOfTransmission As Byte = &H4
+    'ACK ACKNOLEDGE
+    Public Ack As Byte = &H6
+    'NAK NOT ACKNOLEDGE
+    Public Nak As Byte = &H15
+    'CAN CANCEL
+    Public CAN As Byte = &H18
+
+    Public bytestoread As Integer
+    Public data(4096) As Byte
+    Public cmddata() As Byte = {&H4}
+    Public ReadIndex As Integer
+    Public dir As String
+    Public len, length, count As Integer
+    Public flashflag, reqflag, entflag As Boolean
+
+
+    '声明一个子过程 当串口有接受事件时实现 如果是采用查询方式 则不用它也能实现
+    Public Sub datareceived()
+        If flashflag = False Then
+            MainForm.EnterTimer.Enabled = False
+            flaginit(True, True, True, True, False, True)
+
+            If entflag = False Then
+                MainForm.StatusLabel.Text = "状态：无操作"
+                entflag = True
+            End If
+
+        End If
+
+        bytestoread = MainForm.ComPort.BytesToRead
+        ' Bytes are stored from index 1, so the loop runs 1 To bytestoread.
+        MainForm.ComPort.Read(data, 1, bytestoread)
+        For ReadIndex = 1 To bytestoread
+            If (data(ReadIndex) = Ack) And (flashflag = True) Then
+
+                ' After the last block, each ACK gets EOT. When count reaches len the transfer is
+                ' reported finished.
+                If (count + 1) >= len Then
+                    MainForm.ComPort.Write(cmddata, 0, 1)
+                    If count = len Then
+
+                        MainForm.LogBox.Text = MainForm.LogBox.Text + Chr(13) + Chr(10) + "数据帧发送完毕！" + Chr(13) + Chr(10) + "请等待反馈回""Write Success""后再关电源"
+                        MainForm.StatusLabel.Text = "状态：数据发送完毕"
+                        flaginit(True, True, True, True, False, True)
+                        processviewer()
+
+                    End If
+                    count = count + 1
+                Else
+                    count = count + 1
+                    xmodem(count)
+                    processviewer()
+                End If
+
+
+            ElseIf (data(ReadIndex) = Nak) And (flashflag = True) Then
+
+                ' A NAK resends the current block, or EOT once the blocks are done.
+                If (count + 1) >= len Then
+                    MainForm.ComPort.Write(cmddata, 0, 1)
+                Else
+                    xmodem(count)
+                End If
+
+                ' The first NAK starts the transfer, so the timeout is stopped only once.
+                If reqflag = False Then
+                    MainForm.StatusLabel.Text = "状态：正在发送"
+                    MainForm.TimeoutTimer.Enabled = False
+                    reqflag = True
+                End If
+
+
+            ElseIf (data(ReadIndex) = CAN) And (flashflag = True) Then
+
+                MainForm.LogBox.Text = MainForm.LogBox.Text + Chr(13) + Chr(10) + "请求终止传送！" + Chr(13) + Chr(10)
+                MainForm.StatusLabel.Text = "状态：无操作"
+                flaginit(True, True, True, True, False, True)
+                processviewer()
+                reqflag = True
+
+
+            Else
+                MainForm.LogBox.Text = MainForm.LogBox.Text + Chr(data(ReadIndex))
+
+
+            End If
+
+
+        Next
+    End Sub
+
+    ' Protocol xmodem
+    'num must not more (length/128)
+    Public Sub xmodem(ByVal num As Integer)
+        ' The frame is 132 bytes: SOH, block number, its complement, 128 data bytes and the
+        ' checksum.
+        Dim d(131) As Byte, e As Integer
+        Dim f, g As Integer
+
+        ' XMODEM block numbers start at 1 and wrap after 255, so num 0 sends block 1 and num 255
+        ' sends block 0.
+        e = (num + 1) Mod 256
+        f = 0
+
+        FileOpen(1, dir, OpenMode.Binary)
+        For g = 0 To 127
+            'the whole file length=length, so...
+            If (g + 1 + num * 128) <= length Then
+                FileGet(1, d(g + 3), g + 1 + num * 128)
+            Else
+                ' A short last block is padded with &H1A up to 128 bytes.
+                d(g + 3) = &H1A     '一般其最后一帧为&H1A即26的ASCII码
+            End If
+            f = f + d(g + 3)
+        Next
+        FileClose(1)
+
+        ' The checksum is the sum of the 128 data bytes mod 256. Header and block number are not
+        ' included.
+        d(131) = f Mod 256
+        d(0) = StartOfHeader
+        d(1) = e
+        ' The device checks this complement byte against the block number.
+        d(2) = 255 - e
+        MainForm.ComPort.Write(d, 0, 132)
+
+    End Sub
+
+    '初始化界面按钮
+    Public Sub flaginit(ByVal browse As Boolean, ByVal sendenter As Boolean, ByVal sendmm As Boolean, ByVal flash As Boolean, ByVal flag As Boolean, ByVal combo As Boolean)
+        flashflag = flag
+        MainForm.SendMmButton.Enabled = sendmm
+        MainForm.EnterButton.Enabled = sendenter
+        MainForm.BrowseButton.Enabled = browse
+        MainForm.flash.Enabled = flash
+        MainForm.PortSelector.Enabled = combo
+
+    End Sub
+    Public Sub processviewer()
+        If count <= len Then
+            ' len must be nonzero. For example, count 5 and len 20 give 25.
+            MainForm.SendProgress.Value = (count * 100) \ len
+        End If
+    End Sub
+
+
+End Module
