@@ -8,11 +8,8 @@ Namespace Global.System.IO.Ports
     Public Class SerialPort
         Inherits Global.System.ComponentModel.Component
 
-        ' The device on each port: the receiver stand-in on COM1. A test may put its own on a port.
-        Public Shared ReadOnly Devices As New Dictionary(Of String, Global.XmodemUploader.SerialDevice) From {{"COM1", New Global.XmodemUploader.Receiver()}}
-
         Public Event DataReceived As SerialDataReceivedEventHandler
-        Public Property PortName As String = "COM1"
+        Private name As String = "COM1"
         Public Property BaudRate As Integer = 9600
 
         Private ReadOnly buffer As New Queue(Of Byte)
@@ -24,8 +21,18 @@ Namespace Global.System.IO.Ports
 
         ' Only the ports that have a device on them are listed.
         Public Shared Function GetPortNames() As String()
-            Return Devices.Keys.ToArray()
+            Return Global.XmodemUploader.SerialDevice.Ports.Keys.ToArray()
         End Function
+
+        Public Property PortName As String
+            Get
+                Return name
+            End Get
+            Set(ByVal value As String)
+                If IsOpen Then Throw New InvalidOperationException("The port is already open.")
+                name = value
+            End Set
+        End Property
 
         Public ReadOnly Property IsOpen As Boolean
             Get
@@ -34,7 +41,7 @@ Namespace Global.System.IO.Ports
         End Property
 
         Public Sub Open()
-            If Not Devices.TryGetValue(PortName, device) Then
+            If Not Global.XmodemUploader.SerialDevice.Ports.TryGetValue(PortName, device) Then
                 Throw New IOException("The port '" & PortName & "' does not exist.")
             End If
             device.Port = Me
@@ -96,6 +103,9 @@ End Namespace
 ' The far end of a stand-in port. This one keeps all that the program wrote to it; a test sends
 ' the answers itself.
 Public Class SerialDevice
+    ' The device on each port: the receiver stand-in on COM1. A test may put its own on a port.
+    Public Shared ReadOnly Ports As New Dictionary(Of String, SerialDevice) From {{"COM1", New Receiver()}}
+
     Friend Port As System.IO.Ports.SerialPort
     Public ReadOnly Written As New List(Of Byte)
 
