@@ -63,7 +63,7 @@ Module serialport
             ElseIf (data(ReadIndex) = Nak) And (flashflag = True) Then
 
                 ' A NAK resends the current block, or EOT once the blocks are done.
-                If (count + 1) >= len Then
+                If count >= len Then
                     MainForm.ComPort.Write(cmddata, 0, 1)
                 Else
                     xmodem(count)
