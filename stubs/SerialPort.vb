@@ -9,9 +9,9 @@ Namespace Global.System.IO.Ports
         Inherits Global.System.ComponentModel.Component
 
         Public Event DataReceived As SerialDataReceivedEventHandler
-        Private name As String = "COM1"
         Public Property BaudRate As Integer = 9600
 
+        Private name As String = "COM1"
         Private ReadOnly buffer As New Queue(Of Byte)
         Private device As Global.XmodemUploader.SerialDevice
 
