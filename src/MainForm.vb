@@ -58,9 +58,10 @@ Public Class MainForm
     Private Sub ComPort_DataReceived(ByVal sender As Object, ByVal e As System.IO.Ports.SerialDataReceivedEventArgs) Handles ComPort.DataReceived
         '事件串口收到数据
         Try
-            ' DataReceived fires on a thread-pool thread. Invoke runs the handler on the UI
-            ' thread, so it can touch controls, and blocks the receive thread until it returns.
-            Me.Invoke(New _mycode(AddressOf serialport.datareceived))
+            ' DataReceived fires on a thread-pool thread. BeginInvoke runs the handler on the UI
+            ' thread, so it can touch controls, without blocking the receive thread: ComPort.Close
+            ' waits for that thread, so the form can close while the receiver is still sending.
+            Me.BeginInvoke(New _mycode(AddressOf serialport.datareceived))
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

@@ -47,11 +47,14 @@ Namespace Global.System.IO.Ports
             device.Port = Me
         End Sub
 
+        ' As the framework's port does, Close waits for a DataReceived handler that is running.
         Public Sub Close()
-            If device IsNot Nothing Then device.Port = Nothing
-            device = Nothing
-            SyncLock buffer
-                buffer.Clear()
+            SyncLock Me
+                If device IsNot Nothing Then device.Port = Nothing
+                device = Nothing
+                SyncLock buffer
+                    buffer.Clear()
+                End SyncLock
             End SyncLock
         End Sub
 
@@ -86,7 +89,8 @@ Namespace Global.System.IO.Ports
         End Property
 
         ' Called by the device. As the framework's port does, DataReceived is raised on a worker
-        ' thread, never on the writer's. Its event data has no public constructor, so it is Nothing.
+        ' thread, never on the writer's, and under the lock that Close takes. Its event data has no
+        ' public constructor, so it is Nothing.
         Friend Sub Deliver(ByVal bytes() As Byte)
             SyncLock buffer
                 For Each b As Byte In bytes
@@ -94,7 +98,9 @@ Namespace Global.System.IO.Ports
                 Next
             End SyncLock
             Threading.ThreadPool.QueueUserWorkItem(Sub(state)
-                                                       If IsOpen AndAlso BytesToRead > 0 Then RaiseEvent DataReceived(Me, Nothing)
+                                                       SyncLock Me
+                                                           If IsOpen AndAlso BytesToRead > 0 Then RaiseEvent DataReceived(Me, Nothing)
+                                                       End SyncLock
                                                    End Sub)
         End Sub
     End Class

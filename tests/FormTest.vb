@@ -62,6 +62,8 @@ Public MustInherit Class FormTest
 
     Public Sub Dispose() Implements IDisposable.Dispose
         modals.Stop()
+        ' Runs what a DataReceived handler may still be waiting for, so that this Close can't hang.
+        Application.DoEvents()
         If Not Form.IsDisposed Then Form.Close()
     End Sub
 End Class

@@ -92,8 +92,15 @@ Public Class JobTests
 
     <Fact>
     Public Sub CloseClosesThePort()
+        ' The receiver is still sending: its DataReceived handler is running as the form closes. A
+        ' Close that hangs on it is interrupted after 5 s.
         Form.PortSelector.SelectedIndex = 1
-        Form.Close()
+        Probe.Send({65})
+        Threading.Thread.Sleep(300)
+        Dim ui As Threading.Thread = Threading.Thread.CurrentThread
+        Using hang As New Threading.Timer(Sub(state) ui.Interrupt(), Nothing, 5000, Threading.Timeout.Infinite)
+            Form.Close()
+        End Using
         Assert.False(Form.ComPort.IsOpen)
     End Sub
 End Class
