@@ -101,35 +101,35 @@ Module serialport
     Public Sub xmodem(ByVal num As Integer)
         ' The frame is 132 bytes: SOH, block number, its complement, 128 data bytes and the
         ' checksum.
-        Dim d(131) As Byte, e As Integer
-        Dim f, g As Integer
+        Dim frame(131) As Byte, block As Integer
+        Dim sum, i As Integer
 
         ' XMODEM block numbers start at 1 and wrap after 255, so num 0 sends block 1 and num 255
         ' sends block 0.
-        e = (num + 1) Mod 256
-        f = 0
+        block = (num + 1) Mod 256
+        sum = 0
 
         FileOpen(1, dir, OpenMode.Binary)
-        For g = 0 To 127
+        For i = 0 To 127
             'the whole file length=length, so...
-            If (g + 1 + num * 128) <= length Then
-                FileGet(1, d(g + 3), g + 1 + num * 128)
+            If (i + 1 + num * 128) <= length Then
+                FileGet(1, frame(i + 3), i + 1 + num * 128)
             Else
                 ' A short last block is padded with &H1A up to 128 bytes.
-                d(g + 3) = &H1A     '一般其最后一帧为&H1A即26的ASCII码
+                frame(i + 3) = &H1A     '一般其最后一帧为&H1A即26的ASCII码
             End If
-            f = f + d(g + 3)
+            sum = sum + frame(i + 3)
         Next
         FileClose(1)
 
         ' The checksum is the sum of the 128 data bytes mod 256. Header and block number are not
         ' included.
-        d(131) = f Mod 256
-        d(0) = StartOfHeader
-        d(1) = e
+        frame(131) = sum Mod 256
+        frame(0) = StartOfHeader
+        frame(1) = block
         ' The device checks this complement byte against the block number.
-        d(2) = 255 - e
-        MainForm.ComPort.Write(d, 0, 132)
+        frame(2) = 255 - block
+        MainForm.ComPort.Write(frame, 0, 132)
 
     End Sub
 
