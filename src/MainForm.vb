@@ -29,7 +29,7 @@ Public Class MainForm
         '选择串口号的下拉列表
         Try
             ' PortName cannot be changed while the port is open, so the old port is closed first.
-            If ComPort.IsOpen.ToString = "True" Then
+            If ComPort.IsOpen Then
                 '判断若已打开串口，关闭
                 ComPort.Close()
             End If

@@ -14,7 +14,7 @@ Module serialport
 
     Public bytestoread As Integer
     Public data(4096) As Byte
-    Public cmddata() As Byte = {&H4}
+    Public cmddata() As Byte = {EndOfTransmission}
     Public ReadIndex As Integer
     Public dir As String
     Public len, length, count As Integer
@@ -46,7 +46,7 @@ Module serialport
                     MainForm.ComPort.Write(cmddata, 0, 1)
                     If count = len Then
 
-                        MainForm.LogBox.Text = MainForm.LogBox.Text + Chr(13) + Chr(10) + "数据帧发送完毕！" + Chr(13) + Chr(10) + "请等待反馈回""Write Success""后再关电源"
+                        MainForm.LogBox.Text = MainForm.LogBox.Text + vbCrLf + "数据帧发送完毕！" + vbCrLf + "请等待反馈回""Write Success""后再关电源"
                         MainForm.StatusLabel.Text = "状态：数据发送完毕"
                         flaginit(True, True, True, True, False, True)
                         processviewer()
@@ -79,7 +79,7 @@ Module serialport
 
             ElseIf (data(ReadIndex) = CAN) And (flashflag = True) Then
 
-                MainForm.LogBox.Text = MainForm.LogBox.Text + Chr(13) + Chr(10) + "请求终止传送！" + Chr(13) + Chr(10)
+                MainForm.LogBox.Text = MainForm.LogBox.Text + vbCrLf + "请求终止传送！" + vbCrLf
                 MainForm.StatusLabel.Text = "状态：无操作"
                 flaginit(True, True, True, True, False, True)
                 processviewer()
