@@ -35,7 +35,7 @@ Partial Class MainForm
         Me.SendMmButton = New System.Windows.Forms.Button()
         Me.EnterButton = New System.Windows.Forms.Button()
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
-        Me.flash = New System.Windows.Forms.Button()
+        Me.FlashButton = New System.Windows.Forms.Button()
         Me.BrowseButton = New System.Windows.Forms.Button()
         Me.EnterTimer = New System.Windows.Forms.Timer(Me.components)
         Me.Label2 = New System.Windows.Forms.Label()
@@ -172,15 +172,15 @@ Partial Class MainForm
         Me.PictureBox1.TabIndex = 11
         Me.PictureBox1.TabStop = False
         '
-        'flash
+        'FlashButton
         '
-        Me.flash.Image = My.Resources.Resources.btpic
-        Me.flash.Location = New System.Drawing.Point(416, 42)
-        Me.flash.Name = "flash"
-        Me.flash.Size = New System.Drawing.Size(67, 24)
-        Me.flash.TabIndex = 8
-        Me.flash.Text = "刷入文件"
-        Me.flash.UseVisualStyleBackColor = True
+        Me.FlashButton.Image = My.Resources.Resources.btpic
+        Me.FlashButton.Location = New System.Drawing.Point(416, 42)
+        Me.FlashButton.Name = "FlashButton"
+        Me.FlashButton.Size = New System.Drawing.Size(67, 24)
+        Me.FlashButton.TabIndex = 8
+        Me.FlashButton.Text = "刷入文件"
+        Me.FlashButton.UseVisualStyleBackColor = True
         '
         'BrowseButton
         '
@@ -244,7 +244,7 @@ Partial Class MainForm
         Me.Controls.Add(Me.PictureBox1)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.LogBox)
-        Me.Controls.Add(Me.flash)
+        Me.Controls.Add(Me.FlashButton)
         Me.Controls.Add(Me.PortSelector)
         Me.Controls.Add(Me.StatusBar)
         Me.Controls.Add(Me.BrowseButton)
@@ -271,7 +271,7 @@ Partial Class MainForm
     Friend WithEvents ClockTimer As System.Windows.Forms.Timer
     Friend WithEvents PortStatusLabel As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents PortSelector As System.Windows.Forms.ComboBox
-    Friend WithEvents flash As System.Windows.Forms.Button
+    Friend WithEvents FlashButton As System.Windows.Forms.Button
     Friend WithEvents LogBox As System.Windows.Forms.TextBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents StatusLabel As System.Windows.Forms.ToolStripStatusLabel

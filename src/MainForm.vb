@@ -17,7 +17,7 @@ Public Class MainForm
         PortSelector.SelectedIndex = -1
         serialport.flashflag = False
         serialport.entflag = True
-        flash.Enabled = False
+        FlashButton.Enabled = False
         SendMmButton.Enabled = False
         EnterButton.Enabled = False
         FilePathBox.Text = ""
@@ -38,12 +38,12 @@ Public Class MainForm
                 ComPort.PortName = PortSelector.SelectedItem.ToString()
                 ComPort.Open()
                 PortStatusLabel.Text = "端口状态：" & PortSelector.SelectedItem.ToString() & "已打开"
-                flash.Enabled = True
+                FlashButton.Enabled = True
                 SendMmButton.Enabled = True
                 EnterButton.Enabled = True
             Else
                 PortStatusLabel.Text = "端口状态：端口未打开"
-                flash.Enabled = False
+                FlashButton.Enabled = False
                 SendMmButton.Enabled = False
                 EnterButton.Enabled = False
             End If
@@ -92,7 +92,7 @@ Public Class MainForm
         End If
     End Sub
 
-    Private Sub flash_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles flash.Click
+    Private Sub FlashButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FlashButton.Click
         '执行刷入事件
         If serialport.dir <> "" Then
             ' Counts 128-byte blocks, rounding up. A 1048576-byte image gives 8192 blocks; a

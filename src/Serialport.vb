@@ -139,7 +139,7 @@ Module serialport
         MainForm.SendMmButton.Enabled = sendmm
         MainForm.EnterButton.Enabled = sendenter
         MainForm.BrowseButton.Enabled = browse
-        MainForm.flash.Enabled = flash
+        MainForm.FlashButton.Enabled = flash
         MainForm.PortSelector.Enabled = combo
 
     End Sub

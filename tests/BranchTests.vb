@@ -23,7 +23,7 @@ Public Class BranchTests
         serialport.dir = Image(200)
         Dim data As Byte() = IO.File.ReadAllBytes(serialport.dir)
         Form.PortSelector.SelectedIndex = 1
-        Form.flash.PerformClick()
+        Form.FlashButton.PerformClick()
         Assert.Equal(Frame(1, data.Take(128)), Answer(serialport.Nak))
         Assert.Equal("状态：正在发送", Form.StatusLabel.Text)
         Assert.False(Form.TimeoutTimer.Enabled)
@@ -40,12 +40,12 @@ Public Class BranchTests
     Public Sub CancelEndsTheTransfer()
         serialport.dir = Image(200)
         Form.PortSelector.SelectedIndex = 1
-        Form.flash.PerformClick()
+        Form.FlashButton.PerformClick()
         Answer(serialport.Nak)
         Probe.Send({serialport.CAN})
         Pump(Function() Form.StatusLabel.Text = "状态：无操作")
         Assert.Contains("请求终止传送！", Form.LogBox.Text)
-        Assert.True(Form.flash.Enabled And Form.BrowseButton.Enabled And Form.PortSelector.Enabled)
+        Assert.True(Form.FlashButton.Enabled And Form.BrowseButton.Enabled And Form.PortSelector.Enabled)
     End Sub
 
     <Fact>
@@ -53,9 +53,9 @@ Public Class BranchTests
         serialport.dir = Image(200)
         Form.PortSelector.SelectedIndex = 1
         Form.TimeoutTimer.Interval = 100
-        Form.flash.PerformClick()
+        Form.FlashButton.PerformClick()
         Pump(Function() Form.StatusLabel.Text = "状态：等待超时")
-        Assert.True(Form.flash.Enabled And Form.BrowseButton.Enabled And Form.PortSelector.Enabled)
+        Assert.True(Form.FlashButton.Enabled And Form.BrowseButton.Enabled And Form.PortSelector.Enabled)
         Assert.Empty(Probe.Written)
     End Sub
 
@@ -73,7 +73,7 @@ Public Class BranchTests
     <Fact>
     Public Sub FlashWithoutImageAsksForOne()
         Form.PortSelector.SelectedIndex = 1
-        Form.flash.PerformClick()
+        Form.FlashButton.PerformClick()
         Assert.Equal({"请先选择要刷入的文件！"}, Messages)
         Assert.Equal("状态：无操作", Form.StatusLabel.Text)
     End Sub
@@ -85,6 +85,6 @@ Public Class BranchTests
         Assert.Contains("COM2", Assert.Single(Messages))
         Assert.Equal(-1, Form.PortSelector.SelectedIndex)
         Assert.Equal("端口状态：端口未打开", Form.PortStatusLabel.Text)
-        Assert.False(Form.EnterButton.Enabled Or Form.SendMmButton.Enabled Or Form.flash.Enabled)
+        Assert.False(Form.EnterButton.Enabled Or Form.SendMmButton.Enabled Or Form.FlashButton.Enabled)
     End Sub
 End Class

@@ -8,7 +8,7 @@ Public Class StartTest
         AddHandler look.Tick, Sub()
                                   look.Stop()
                                   Dim form As MainForm = Global.XmodemUploader.My.MyProject.Forms.MainForm
-                                  seen.AddRange({form.Visible, form.PortSelector.Items.Contains("COM1"), form.TimeLabel.Text.StartsWith("当前时间："), form.EnterButton.Enabled, form.SendMmButton.Enabled, form.flash.Enabled, form.BrowseButton.Enabled, form.PictureBox1.Image IsNot Nothing, form.EnterButton.Image IsNot Nothing, form.Icon.Width})
+                                  seen.AddRange({form.Visible, form.PortSelector.Items.Contains("COM1"), form.TimeLabel.Text.StartsWith("当前时间："), form.EnterButton.Enabled, form.SendMmButton.Enabled, form.FlashButton.Enabled, form.BrowseButton.Enabled, form.PictureBox1.Image IsNot Nothing, form.EnterButton.Image IsNot Nothing, form.Icon.Width})
                                   form.Close()
                               End Sub
         Global.XmodemUploader.My.MyProject.Application.Run(New String() {})
@@ -26,7 +26,7 @@ Public Class JobTests
         Assert.Empty(Messages)
         Assert.Equal("端口状态：COM2已打开", Form.PortStatusLabel.Text)
         Assert.True(Form.ComPort.IsOpen)
-        Assert.True(Form.EnterButton.Enabled And Form.SendMmButton.Enabled And Form.flash.Enabled)
+        Assert.True(Form.EnterButton.Enabled And Form.SendMmButton.Enabled And Form.FlashButton.Enabled)
     End Sub
 
     <Fact>
@@ -72,13 +72,13 @@ Public Class JobTests
         Form.SendMmButton.PerformClick()
         Pump(Function() Form.StatusLabel.Text = "状态：发送mm完成")
         Form.BrowseButton.PerformClick()
-        Form.flash.PerformClick()
+        Form.FlashButton.PerformClick()
         Assert.Equal("状态：等待请求信号", Form.StatusLabel.Text)
         Pump(Function() Form.LogBox.Text.Contains("Write Success"), 120)
         Assert.Contains("数据帧发送完毕！", Form.LogBox.Text)
         Assert.Equal("状态：数据发送完毕", Form.StatusLabel.Text)
         Assert.Equal(100, Form.SendProgress.Value)
-        Assert.True(Form.flash.Enabled)
+        Assert.True(Form.FlashButton.Enabled)
         Assert.Equal(IO.File.ReadAllBytes(Chosen), IO.File.ReadAllBytes(Receiver.ImagePath))
     End Sub
 
