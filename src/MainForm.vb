@@ -1,5 +1,5 @@
 Public Class MainForm
-    Delegate Sub _mycode()
+    Delegate Sub DataReceivedCallback()
 
     Private Sub MainForm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         '关闭窗体时，关闭串口
@@ -61,7 +61,7 @@ Public Class MainForm
             ' DataReceived fires on a thread-pool thread. BeginInvoke runs the handler on the UI
             ' thread, so it can touch controls, without blocking the receive thread: ComPort.Close
             ' waits for that thread, so the form can close while the receiver is still sending.
-            Me.BeginInvoke(New _mycode(AddressOf serialport.datareceived))
+            Me.BeginInvoke(New DataReceivedCallback(AddressOf serialport.datareceived))
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -109,7 +109,7 @@ Public Class MainForm
             TimeoutTimer.Enabled = True
             StatusLabel.Text = "状态：等待请求信号"
             serialport.count = 0
-            serialport.processviewer()
+            serialport.showprogress()
         Else
             MsgBox("请先选择要刷入的文件！", MsgBoxStyle.Information, "提示框")
         End If

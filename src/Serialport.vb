@@ -49,14 +49,14 @@ Module serialport
                         MainForm.LogBox.Text = MainForm.LogBox.Text + vbCrLf + "数据帧发送完毕！" + vbCrLf + "请等待反馈回""Write Success""后再关电源"
                         MainForm.StatusLabel.Text = "状态：数据发送完毕"
                         flaginit(True, True, True, True, False, True)
-                        processviewer()
+                        showprogress()
 
                     End If
                     count = count + 1
                 Else
                     count = count + 1
                     xmodem(count)
-                    processviewer()
+                    showprogress()
                 End If
 
 
@@ -82,7 +82,7 @@ Module serialport
                 MainForm.LogBox.Text = MainForm.LogBox.Text + vbCrLf + "请求终止传送！" + vbCrLf
                 MainForm.StatusLabel.Text = "状态：无操作"
                 flaginit(True, True, True, True, False, True)
-                processviewer()
+                showprogress()
                 reqflag = True
 
 
@@ -134,8 +134,8 @@ Module serialport
     End Sub
 
     '初始化界面按钮
-    Public Sub flaginit(ByVal browse As Boolean, ByVal sendenter As Boolean, ByVal sendmm As Boolean, ByVal flash As Boolean, ByVal flag As Boolean, ByVal combo As Boolean)
-        flashflag = flag
+    Public Sub flaginit(ByVal browse As Boolean, ByVal sendenter As Boolean, ByVal sendmm As Boolean, ByVal flash As Boolean, ByVal flashing As Boolean, ByVal combo As Boolean)
+        flashflag = flashing
         MainForm.SendMmButton.Enabled = sendmm
         MainForm.EnterButton.Enabled = sendenter
         MainForm.BrowseButton.Enabled = browse
@@ -143,7 +143,7 @@ Module serialport
         MainForm.PortSelector.Enabled = combo
 
     End Sub
-    Public Sub processviewer()
+    Public Sub showprogress()
         If count <= len Then
             ' len must be nonzero. For example, count 5 and len 20 give 25.
             MainForm.SendProgress.Value = (count * 100) \ len
