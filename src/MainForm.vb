@@ -95,8 +95,7 @@ Public Class MainForm
     Private Sub FlashButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FlashButton.Click
         '执行刷入事件
         If serialport.dir <> "" Then
-            ' Counts 128-byte blocks, rounding up. A 1048576-byte image gives 8192 blocks; a
-            ' 1000-byte file would give 7 + 1 = 8.
+            ' Counts 128-byte blocks, rounding up.
             serialport.len = FileLen(serialport.dir) \ 128
             If FileLen(serialport.dir) Mod 128 > 0 Then
                 serialport.len = serialport.len + 1

@@ -145,7 +145,7 @@ Module serialport
     End Sub
     Public Sub showprogress()
         If count <= len Then
-            ' len must be nonzero. For example, count 5 and len 20 give 25.
+            ' len must be nonzero.
             MainForm.SendProgress.Value = (count * 100) \ len
         End If
     End Sub
